@@ -12,7 +12,7 @@ Namespace My
         ''' Each thread gets its own instance of these objects, created the first time that thread
         ''' asks for one.
         ''' </summary>
-        Private s_computer As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.ComputerInfo)
+        Private s_computer As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Devices.ComputerInfo)
         Private s_user As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.User)
         Private s_log As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Logging.Log)
         ''' <summary>
@@ -28,7 +28,7 @@ Namespace My
         ''' Returns information about the host computer.
         ''' </summary>
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-        Friend ReadOnly Property Computer() As Global.Microsoft.VisualBasic.ApplicationServices.ComputerInfo
+        Friend ReadOnly Property Computer() As Global.Microsoft.VisualBasic.Devices.ComputerInfo
             Get
                 ' Calls on different threads don't share one ComputerInfo.
                 Return s_computer.GetInstance()
