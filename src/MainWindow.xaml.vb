@@ -146,7 +146,7 @@ Class MainWindow
                 ' The second disc is chosen only when a description contains "DVD" exactly as
                 ' written (case-sensitive); otherwise the first is used. A combo profile with
                 ' fewer than two discs throws here.
-                If DiscB.SelectSingleNode("DescriptionSideA").InnerText.Contains("DVD") OrElse DiscB.SelectSingleNode("DescriptionSideb").InnerText.Contains("DVD") Then
+                If DiscB.SelectSingleNode("DescriptionSideA").InnerText.Contains("DVD") OrElse DiscB.SelectSingleNode("DescriptionSideB").InnerText.Contains("DVD") Then
                     dData = DiscB
                 Else
                     dData = DiscA
