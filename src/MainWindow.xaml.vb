@@ -3,12 +3,12 @@ Imports System.Net.Sockets
 Imports Newtonsoft.Json
 
 Class MainWindow
-    Private minVersion = New Version(1, 70)
+    Private minVersion As New Version(1, 70)
 
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Try
             'Is HTTPJolie present?
-            If clsJolie.Ping() < CType(minVersion, Version) Then
+            If clsJolie.Ping() < minVersion Then
                 MessageBox.Show($"This program needs HTTPJolie version {minVersion} or later!")
             End If
 
