@@ -45,9 +45,7 @@ Class MainWindow
 
         Try
 
-            Dim myProcesses() As Process
-            myProcesses = Process.GetProcesses
-            For Each P As Process In myProcesses
+            For Each P As Process In Process.GetProcesses
                 ' Names are lowercased, so the prefix match ignores case. The loop doesn't stop at
                 ' the first hit.
                 If P.ProcessName.ToLower.StartsWith("anydvdtray") Then
@@ -164,10 +162,9 @@ Class MainWindow
             'Get DiscID
             Dim res = clsJolie.GetResult($"?cmd=""getinfo""&item=""discid""&drive=""{cboDrives.Text}""")
             If res.HTTPResult = "200" Then
-                Dim s = res.RawData
                 ' Takes the 16 characters from index 7 of the raw reply; a reply shorter than 23
                 ' characters throws, which the catch below reports.
-                txtNewID.Text = s.Substring(7, 16)
+                txtNewID.Text = res.RawData.Substring(7, 16)
                 If txtCurrID.Text = txtNewID.Text Then
                     txtCurrID.Background = Brushes.LightGreen
                 Else
@@ -203,8 +200,7 @@ Class MainWindow
     Private Function GetOpticalDrives() As List(Of String)
         Dim result As New List(Of String)
         Try
-            Dim alldrives() As DriveInfo = DriveInfo.GetDrives()
-            For Each d As DriveInfo In alldrives
+            For Each d As DriveInfo In DriveInfo.GetDrives()
                 If d.DriveType = DriveType.CDRom Then
                     result.Add(d.Name)
                 End If
